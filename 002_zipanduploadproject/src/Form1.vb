@@ -250,8 +250,8 @@ Partial Public Class Form1
             ' If the saved time is not in the list, FindStringExact returns -1 and no time is
             ' selected.
             cmbUploadTime.SelectedIndex = cmbUploadTime.FindStringExact(UploadTime.ToString)
-            ' The alert e-mail fields are filled only when View is empty.
-            If ObjSetting.View = "" Then
+            ' The alert e-mail fields are filled only when View has read Setting.xml.
+            If ObjSetting.View Then
                 txtTo.Text = ObjSetting.Alerttoemail
                 txtCC.Text = ObjSetting.CC
                 txtBcc.Text = ObjSetting.BCC

@@ -1,0 +1,1 @@
+net stop "Pulse Automated schedule FTP"
