@@ -216,6 +216,9 @@ Public Class Service1
         Dim myps As String
         Try
             myps = "Value"
+            ' Emptied first: ReadXml adds the file's rows after those of the last read, and the
+            ' lookups below take the first match, so a reread would keep the old values.
+            _dsXMLFTP.Clear()
             _dsXMLFTP.ReadXml(lstSettingFiles & "\FTPSettings.xml")
             If Not _dsXMLFTP Is Nothing Then
                 If Not _dsXMLFTP.Tables Is Nothing Then
