@@ -55,6 +55,12 @@ Friend Module Support
         ds.WriteXml(file)
     End Sub
 
+    Public Function KeyValue(ByVal file As String, ByVal key As String) As String
+        Dim ds As New DataSet
+        ds.ReadXml(file)
+        Return ds.Tables(0).Select("Key='" & key & "'")(0)("Value").ToString
+    End Function
+
     ''' <summary>Sets columns of the first row of a one-row file (NextUpload.xml, Setting.xml).</summary>
     Public Sub SetRow(ByVal file As String, ByVal ParamArray pairs() As String)
         Dim ds As New DataSet
