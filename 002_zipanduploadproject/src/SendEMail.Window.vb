@@ -17,7 +17,6 @@ Partial Public Class SendEMail
             dtTable.TableName = "Setting"
             dsSettings.Tables.Add(dtTable)
             dsSettings.WriteXml(_XMLPath)
-            dsSettings.Tables.Remove(dtTable)
             Return ""
         Catch ex As Exception
             Error_Handler_File("Update settings", ex.StackTrace, ex.Message, Err.Number.ToString())

@@ -36,6 +36,7 @@ Public Class WindowTests
                     window.Show()
                     body(window)
                     watch.Stop()
+                    window.Timer1.Stop()
                     window.Dispose()
                 Catch ex As Exception
                     failure = ex
