@@ -19,22 +19,9 @@ Public Class AutoBackupServiceTests
         SetKeys(SettingsFile, "LocalPath", LocalPath)
     End Sub
 
-    Private Function Started() As Service1
-        Dim service As New Service1
-        service.Timer1.Stop()
-        CallMember(service, "OnStart", New Object() {New String() {}})
-        Return service
-    End Function
-
-    Private Sub Tick(ByVal service As Service1, ByVal due As Boolean)
-        SetRow(NextUploadFile, "UploadTime", Stamp(If(due, Now.AddHours(-1), Now.AddHours(1))))
-        CallMember(service, "Timer1_Elapsed", Nothing, Nothing)
-        service.Timer1.Stop()
-    End Sub
-
     <Fact>
     Public Sub StartLogsReadsTheSettingsAndCreatesTheLog()
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         Dim flow As String = Path.Combine(SettingFiles, "AppFlow_" & Now.Month & Now.Year & ".txt")
         Assert.Contains("ServiceStarted", File.ReadAllText(flow))
         Assert.Equal("127.0.0.1", service.StrRemoteHost)
@@ -48,9 +35,9 @@ Public Class AutoBackupServiceTests
         WriteFile(LocalPath, "alpha.txt", 100)
         WriteFile(LocalPath, "beta.log", 100000)
         Dim mails As Integer = MailCount()
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         Dim dueAt As Date = CDate(Stamp(Now.AddHours(-1)))
-        Tick(service, True)
+        Tick(service, NextUploadFile, True)
 
         Assert.True(OnFtp("alpha.zip") And OnFtp("beta.zip"))
         Assert.Equal("Uploaded", LogStatus(LogFile)("alpha.zip"))
@@ -65,13 +52,13 @@ Public Class AutoBackupServiceTests
     Public Sub SelectionGoesByLastWriteAndForeverTakesOldFiles()
         WriteFile(LocalPath, "recent.txt", 10, 7)
         WriteFile(LocalPath, "old.txt", 10, 8)
-        Dim service As Service1 = Started()
-        Tick(service, True)
+        Dim service As Service1 = Started(Of Service1)()
+        Tick(service, NextUploadFile, True)
         Assert.True(OnFtp("recent.zip"))
         Assert.False(OnFtp("old.zip"))
 
         SetKeys(SettingsFile, "Created_Within", "Forever")
-        Tick(service, True)
+        Tick(service, NextUploadFile, True)
         Assert.True(OnFtp("old.zip"))
     End Sub
 
@@ -79,14 +66,14 @@ Public Class AutoBackupServiceTests
     Public Sub FailedUploadIsLoggedRetryAndUploadedOnALaterTick()
         WriteFile(LocalPath, "gamma.txt", 100)
         Directory.Delete(Path.Combine(FtpRoot, "backup"))
-        Dim service As Service1 = Started()
-        Tick(service, True)
+        Dim service As Service1 = Started(Of Service1)()
+        Tick(service, NextUploadFile, True)
         Assert.Equal("Retry", LogStatus(LogFile)("gamma.zip"))
         Assert.True(File.Exists(Path.Combine(TempZip, "gamma.zip")))
 
         Dim mails As Integer = MailCount()
         Directory.CreateDirectory(Path.Combine(FtpRoot, "backup"))
-        Tick(service, False)
+        Tick(service, NextUploadFile, False)
         Assert.True(OnFtp("gamma.zip"))
         Assert.Equal("Uploaded", LogStatus(LogFile)("gamma.zip"))
         Assert.False(File.Exists(Path.Combine(TempZip, "gamma.zip")))
@@ -99,7 +86,7 @@ Public Class AutoBackupServiceTests
         WriteFile(Path.Combine(FtpRoot, "backup"), "old.zip", 10)
         WriteFile(Path.Combine(FtpRoot, "backup"), "new.zip", 10)
         WriteLog(LogFile, {"old.zip", Today.AddDays(-7).ToShortDateString, "Uploaded"}, {"new.zip", Today.AddDays(-6).ToShortDateString, "Uploaded"})
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         service.created_within = "Forever"
         service.delete_uploaded_file()
         Assert.True(OnFtp("old.zip"))

@@ -17,22 +17,9 @@ Public Class OnlinebackupTests
         SetKeys(Path.Combine(AppDir, "FTPSettings.xml"), "LocalPath", LocalPath)
     End Sub
 
-    Private Function Started() As Service1
-        Dim service As New Service1
-        service.Timer1.Stop()
-        CallMember(service, "OnStart", New Object() {New String() {}})
-        Return service
-    End Function
-
-    Private Sub Tick(ByVal service As Service1, ByVal due As Boolean)
-        SetRow(NextUploadFile, "UploadTime", Stamp(If(due, Now.AddHours(-1), Now.AddHours(1))))
-        CallMember(service, "Timer1_Elapsed", Nothing, Nothing)
-        service.Timer1.Stop()
-    End Sub
-
     <Fact>
     Public Sub StartReadsTheSettingsAndCreatesTheLog()
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         Assert.Equal("127.0.0.1", service.StrRemoteHost)
         Assert.Equal("\\backup", service.StrRemotePath)
         Assert.Equal(LocalPath, service.StrLocalPath)
@@ -45,9 +32,9 @@ Public Class OnlinebackupTests
         WriteFile(LocalPath, "alpha.txt", 100)
         WriteFile(LocalPath, "beta.log", 200)
         Dim mails As Integer = MailCount()
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         Dim dueAt As Date = CDate(Stamp(Now.AddHours(-1)))
-        Tick(service, True)
+        Tick(service, NextUploadFile, True)
 
         Assert.True(OnFtp("alpha.zip") And OnFtp("beta.zip"))
         Assert.Equal("Uploaded", LogStatus(LogFile)("alpha.zip"))
@@ -65,13 +52,13 @@ Public Class OnlinebackupTests
         WriteFile(LocalPath, "old.txt", 10, 8)
         WriteFile(LocalPath, "done.txt", 10)
         WriteLog(LogFile, {"done.zip", Today.ToShortDateString, "Uploaded"})
-        Dim service As Service1 = Started()
-        Tick(service, True)
+        Dim service As Service1 = Started(Of Service1)()
+        Tick(service, NextUploadFile, True)
         Assert.True(OnFtp("small.zip"))
         Assert.False(OnFtp("large.zip") Or OnFtp("old.zip") Or OnFtp("done.zip"))
 
         service.created_within = "Forever"
-        Tick(service, True)
+        Tick(service, NextUploadFile, True)
         Assert.True(OnFtp("old.zip"))
         Assert.False(OnFtp("large.zip") Or OnFtp("done.zip"))
     End Sub
@@ -80,14 +67,14 @@ Public Class OnlinebackupTests
     Public Sub FailedUploadIsLoggedRetryAndUploadedOnALaterTick()
         WriteFile(LocalPath, "gamma.txt", 100)
         Directory.Delete(Path.Combine(FtpRoot, "backup"))
-        Dim service As Service1 = Started()
-        Tick(service, True)
+        Dim service As Service1 = Started(Of Service1)()
+        Tick(service, NextUploadFile, True)
         Assert.Equal("Retry", LogStatus(LogFile)("gamma.zip"))
         Assert.True(File.Exists(Path.Combine(TempFolder, "gamma.zip")))
 
         Dim mails As Integer = MailCount()
         Directory.CreateDirectory(Path.Combine(FtpRoot, "backup"))
-        Tick(service, False)
+        Tick(service, NextUploadFile, False)
         Assert.True(OnFtp("gamma.zip"))
         Assert.Equal("Uploaded", LogStatus(LogFile)("gamma.zip"))
         Assert.False(File.Exists(Path.Combine(TempFolder, "gamma.zip")))
@@ -97,7 +84,7 @@ Public Class OnlinebackupTests
 
     <Fact>
     Public Sub UploadCountsOnlyWhenTheRemoteSizeEqualsTheZip()
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         WriteFile(EmptyFolder(TempFolder), "same.zip", 30)
         WriteFile(Path.Combine(FtpRoot, "backup"), "same.zip", 30)
         WriteFile(TempFolder, "short.zip", 30)
@@ -111,7 +98,7 @@ Public Class OnlinebackupTests
         WriteFile(Path.Combine(FtpRoot, "backup"), "old.zip", 10)
         WriteFile(Path.Combine(FtpRoot, "backup"), "new.zip", 10)
         WriteLog(LogFile, {"old.zip", Today.AddDays(-7).ToShortDateString, "Uploaded"}, {"new.zip", Today.AddDays(-6).ToShortDateString, "Uploaded"})
-        Dim service As Service1 = Started()
+        Dim service As Service1 = Started(Of Service1)()
         service.created_within = "Forever"
         service.delete_uploaded_file()
         Assert.True(OnFtp("old.zip"))
@@ -144,7 +131,7 @@ Public Class OnlinebackupTests
     <Fact>
     Public Sub ErrorsAndFlowAreLoggedBesideTheExecutable()
         File.Delete(Path.Combine(AppDir, "FTPSettings.xml"))
-        Started()
+        Started(Of Service1)()
         Assert.Contains("Form Name : GetFtpdata", File.ReadAllText(Path.Combine(AppDir, "Errors.txt")))
         Assert.Contains("GetFtpdata :Failed", File.ReadAllText(Path.Combine(AppDir, "AppFlow.txt")))
     End Sub

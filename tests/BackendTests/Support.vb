@@ -114,6 +114,25 @@ Friend Module Support
         Return File.ReadAllText(New DirectoryInfo(Path.Combine(MailDir, "new")).GetFiles().OrderBy(Function(f) f.LastWriteTimeUtc).Last().FullName)
     End Function
 
+    ''' <summary>Starts a service as mono-service does, with its timer stopped so that the tests tick it.</summary>
+    Public Function Started(Of TService As {ServiceProcess.ServiceBase, New})() As TService
+        Dim service As New TService
+        ServiceTimer(service).Stop()
+        CallMember(service, "OnStart", New Object() {New String() {}})
+        Return service
+    End Function
+
+    ''' <summary>Makes the next upload due or not, then runs one Elapsed of the service's timer.</summary>
+    Public Sub Tick(ByVal service As ServiceProcess.ServiceBase, ByVal nextUploadFile As String, ByVal due As Boolean)
+        SetRow(nextUploadFile, "UploadTime", Stamp(If(due, Now.AddHours(-1), Now.AddHours(1))))
+        CallMember(service, "Timer1_Elapsed", Nothing, Nothing)
+        ServiceTimer(service).Stop()
+    End Sub
+
+    Private Function ServiceTimer(ByVal service As ServiceProcess.ServiceBase) As Timers.Timer
+        Return service.GetType().GetProperty("Timer1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(service)
+    End Function
+
     ''' <summary>Calls a member of target whatever its access, as the service host or the timer does.</summary>
     Public Function CallMember(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
         Dim method As MethodInfo = target.GetType().GetMethods(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length)
