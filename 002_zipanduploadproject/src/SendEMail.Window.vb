@@ -9,7 +9,7 @@ Partial Public Class SendEMail
     Public dtTable As DataTable
 
     ''' <summary>
-    ''' Writes the first row of dtTable to Setting.xml. Returns "" when saved, else the error text.
+    ''' Writes dtTable, the settings row, to Setting.xml. Returns "" when saved, else the error text.
     ''' </summary>
     Public Function Update() As String
         Try
