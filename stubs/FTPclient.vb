@@ -15,7 +15,7 @@ Namespace Utilities.FTP
             _password = password
         End Sub
 
-        Friend Shared Function ServerPath(ByVal remotePath As String) As String
+        Private Shared Function ServerPath(ByVal remotePath As String) As String
             Return Regex.Replace(remotePath.Replace("\", "/"), "/{2,}", "/")
         End Function
 
