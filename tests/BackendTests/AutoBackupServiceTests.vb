@@ -7,7 +7,8 @@ Imports Xunit
 ''' application data folder, against the FTP and mail servers of .ci/run.
 ''' </summary>
 Public Class AutoBackupServiceTests
-    Private ReadOnly SettingFiles As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AutomatedFTP")
+    Implements IClassFixture(Of AutomatedFtpFolder)
+    Private ReadOnly SettingFiles As String = AutomatedFtpFolder.Folder
     Private ReadOnly LocalPath As String = NewFolder()
     Private ReadOnly LogFile As String = Path.Combine(SettingFiles, "updatelog.xml")
     Private ReadOnly SettingsFile As String = Path.Combine(SettingFiles, "FTPSettings.xml")
@@ -126,5 +127,24 @@ Public Class AutoBackupServiceTests
             Assert.Equal(0, installUtil.ExitCode)
             Assert.Contains("OnCommitted", output)
         End Using
+    End Sub
+End Class
+
+''' <summary>
+''' Puts the AutomatedFTP folder that the tests found aside before they run and back after them, so
+''' that their settings, log and files do not stay behind for the service that README installs.
+''' </summary>
+Public Class AutomatedFtpFolder
+    Implements IDisposable
+    Public Shared ReadOnly Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AutomatedFTP")
+    Private ReadOnly Aside As String = Folder & ".before-tests"
+
+    Public Sub New()
+        If Directory.Exists(Folder) Then Directory.Move(Folder, Aside)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
+        If Directory.Exists(Aside) Then Directory.Move(Aside, Folder)
     End Sub
 End Class
