@@ -173,7 +173,7 @@ Public Class SendEMail
                         neMsg &= "<tr>"
                         ' Empty upload or deletion dates become &nbsp; so the cell still renders
                         ' with its border.
-                        Dim neMsg1 As String = "<td><Font face=""tahoma"" size=""1.5"">" & checkMailFrom.ToString() & "<Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("FileName").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Created_Date").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Uploaded_Date").ToString()), "&nbsp;", dr("Uploaded_Date").ToString()) & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Deleted_Date").ToString()), "&nbsp;", dr("Deleted_Date").ToString()) & "</font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Status").ToString() & "</font></td>"
+                        Dim neMsg1 As String = "<td><Font face=""tahoma"" size=""1.5"">" & checkMailFrom.ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("FileName").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Created_Date").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Uploaded_Date").ToString()), "&nbsp;", dr("Uploaded_Date").ToString()) & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Deleted_Date").ToString()), "&nbsp;", dr("Deleted_Date").ToString()) & "</font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Status").ToString() & "</font></td>"
                         neMsg = neMsg & neMsg1 & "</tr>"
                         checkMailFrom += 1
                     Next
@@ -200,9 +200,10 @@ Public Class SendEMail
                         .Body = neMsg
                         .IsBodyHtml = True
 
-                        Dim newClient As New SmtpClient(Smtpserver)
-                        newClient.Credentials = New System.Net.NetworkCredential(Smtpusername, Smtppassword)
-                        newClient.Send(objMM)
+                        Using newClient As New SmtpClient(Smtpserver)
+                            newClient.Credentials = New System.Net.NetworkCredential(Smtpusername, Smtppassword)
+                            newClient.Send(objMM)
+                        End Using
                     End With
                 End If
                 ' Cleared so a later call whose settings file has no rows cannot mail the previous
@@ -220,6 +221,7 @@ Public Class SendEMail
             Exit Function
         Finally
             ' Runs even after the Exit Function calls above.
+            objMM.Dispose()
             objMM = Nothing
 
         End Try

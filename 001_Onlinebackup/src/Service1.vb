@@ -404,9 +404,8 @@ Public Class Service1
 
                 Next fi
                 ApplicationFlow("Deleting older uploaded files from FTP")
-                ' This call replaces updateLogDS and updateLogTable with a fresh read of
-                ' updatelog.xml. It also adds deletion rows to the same mail table before the mail
-                ' is sent.
+                ' This call reloads updateLogDS and updateLogTable from updatelog.xml. It also adds
+                ' deletion rows to the same mail table before the mail is sent.
                 Call delete_uploaded_file()
                 If isanyfileuploaded Then
                     ApplicationFlow("Sending mail")
@@ -475,8 +474,8 @@ Public Class Service1
                             Try
                                 fclient = New Utilities.FTP.FTPclient(StrRemoteHost, StrRemoteUser, StrRemotePassword)
 
-                                If fclient.FtpFileExists(StrRemotePath.ToString.Trim() + "/" + filename.ToString.Trim()) Then
-                                    fclient.FtpDelete(StrRemotePath.ToString.Trim() + "/" + filename.ToString.Trim())
+                                If fclient.FtpFileExists(StrRemotePath.ToString.Trim() + "/" + dr("FileName").ToString.Trim()) Then
+                                    fclient.FtpDelete(StrRemotePath.ToString.Trim() + "/" + dr("FileName").ToString.Trim())
                                 End If
                             Catch ex As Exception
                                 Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
@@ -509,10 +508,9 @@ Public Class Service1
             Directory.CreateDirectory(My.Application.Info.DirectoryPath + "\Temp")
         End If
 
-        ' A name without a dot makes Split(".")(1) throw outside the Try, which ends the whole
-        ' scan in getfiles' Catch. The "zip" test is case-sensitive, so ".ZIP" files are zipped
-        ' again.
-        If filename.Split(".")(1) = "zip" Then
+        ' A name without a dot is zipped. The "zip" test is case-sensitive, so ".ZIP" files are
+        ' zipped again.
+        If filename.Split(".").Length > 1 AndAlso filename.Split(".")(1) = "zip" Then
             ' File.Copy does not overwrite. This works because getfiles empties Temp before
             ' zipping.
             File.Copy(filepath, My.Application.Info.DirectoryPath + "\Temp\" + filename)
@@ -536,6 +534,7 @@ Public Class Service1
             End If
 
         Catch ex As Exception
+            Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
             Return False
         End Try
     End Function
@@ -591,8 +590,9 @@ Public Class Service1
         Dim dremail As DataRow
         Try
             If File.Exists(My.Application.Info.DirectoryPath + "\updatelog.xml") Then
-                updateLogDS = New DataSet("Files")
-                updateLogTable = New DataTable("File")
+                ' Read back into the log's own table, so a file that holds no rows leaves its
+                ' columns for the next run.
+                updateLogDS.Clear()
                 updateLogDS.ReadXml(My.Application.Info.DirectoryPath + "\updatelog.xml")
                 If updateLogDS.Tables.Count > 0 Then
                     updateLogTable = updateLogDS.Tables(0)
@@ -762,6 +762,10 @@ Public Class Service1
                     ' The file is written back even if no upload succeeded, and without the
                     ' schema.
                     ds.WriteXml(My.Application.Info.DirectoryPath + "\updatelog.xml", XmlWriteMode.IgnoreSchema)
+                    ' The run's copy of the log takes these statuses, so the next run does not write
+                    ' the old ones back.
+                    updateLogDS.Clear()
+                    updateLogDS.ReadXml(My.Application.Info.DirectoryPath + "\updatelog.xml")
                     sMail = New SendEMail
                     If objUploadedLog.Tables(0).Rows.Count > 0 Then
                         sMail.sendMail(objUploadedLog.Tables(0))
@@ -771,7 +775,7 @@ Public Class Service1
             End If
 
         Catch ex As Exception
-
+            Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
         End Try
     End Sub
 

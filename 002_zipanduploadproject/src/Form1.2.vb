@@ -302,7 +302,9 @@ Partial Public Class Form1
                 End If
             End If
         Catch ex As Exception
-
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+            MessageBox.Show(ex.Message.ToString)
+            Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
         End Try
     End Sub
 
@@ -316,12 +318,17 @@ Partial Public Class Form1
             ' The columns must exist before the row is filled by name.
             assignvalues()
 
-            ' The service is restarted only when Update returns an empty string.
-            If ObjSetting.Update() = "" Then
+            ' The service is restarted only when Update returns an empty string. Any other text is
+            ' the error to show.
+            Dim strMessage As String = ObjSetting.Update()
+            If strMessage = "" Then
                 Startservice()
+            Else
+                MessageBox.Show(strMessage, sAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message.ToString)
+            Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
         End Try
     End Sub
 
@@ -441,6 +448,7 @@ Partial Public Class Form1
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString)
+            Timer1.Enabled = True
         End Try
     End Sub
 

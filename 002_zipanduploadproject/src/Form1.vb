@@ -116,6 +116,9 @@ Partial Public Class Form1
         Try
             Dim NODESTR As String = "Value"
             Dim dv As System.Data.DataView
+            ' Emptied first: ReadXml adds the file's rows after those of the last read, and the
+            ' lookups below take the first match, so a reread would keep the old values.
+            _dsXMLFTP.Clear()
             _dsXMLFTP.ReadXml(_XMLFTPPath)
             If _dsXMLFTP Is Nothing = False Then
                 If _dsXMLFTP.Tables Is Nothing = False Then
@@ -181,7 +184,7 @@ Partial Public Class Form1
                     MsgBox("Login successful")
                 End If
             Else
-                ' A failed login is only logged; the user sees no message.
+                MessageBox.Show("FTP Login failed for the user", sAppName, MessageBoxButtons.OK)
                 Module1.Error_Handler_File("TestFTP", CStr(0), "FTP Login failed for the user", CStr(0))
             End If
         Catch ex As Exception
@@ -207,6 +210,7 @@ Partial Public Class Form1
             If objftp.Login() Then
                 MessageBox.Show("Login successful", sAppName, MessageBoxButtons.OK)
             Else
+                MessageBox.Show("FTP Login failed for the user", sAppName, MessageBoxButtons.OK)
                 Module1.Error_Handler_File("TestFTP", CStr(0), "FTP Login failed for the user", CStr(0))
             End If
         Catch ex As Exception

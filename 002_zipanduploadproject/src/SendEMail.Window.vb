@@ -32,9 +32,10 @@ Partial Public Class SendEMail
             Using objMM As New MailMessage(fromAddress, toAddress, subject, body)
                 If ccAddress <> "" Then objMM.CC.Add(ccAddress)
                 If bccAddress <> "" Then objMM.Bcc.Add(bccAddress)
-                Dim newClient As New SmtpClient(smtpServer)
-                newClient.Credentials = New NetworkCredential(smtpUser, smtpPassword)
-                newClient.Send(objMM)
+                Using newClient As New SmtpClient(smtpServer)
+                    newClient.Credentials = New NetworkCredential(smtpUser, smtpPassword)
+                    newClient.Send(objMM)
+                End Using
             End Using
             Return ""
         Catch ex As Exception

@@ -171,7 +171,7 @@ Public Class SendEMail
                 If dt.Rows.Count > 0 Then
                     For Each dr As DataRow In dt.Rows
                         lsEmailString = lsEmailString & "<tr>"
-                        lsHTMLString = "<td><Font face=""tahoma"" size=""1.5"">" & i.ToString() & "<Font></td>" + _
+                        lsHTMLString = "<td><Font face=""tahoma"" size=""1.5"">" & i.ToString() & "</Font></td>" + _
                                        "<td><Font face=""tahoma"" size=""1.5"">" & dr("FileName").ToString & "</Font></td>" + _
                                        "<td><Font face=""tahoma"" size=""1.5"">" & dr("Created_Date").ToString & "</Font></td>" + _
                                        "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Uploaded_Date").ToString), "&nbsp;", dr("Uploaded_Date").ToString) & "</Font></td>" + _
@@ -200,16 +200,17 @@ Public Class SendEMail
                     objNewMail.Subject = My.Computer.Name & " Backup Status at " & DateTime.Now.ToString
                     objNewMail.Body = lsEmailString
                     objNewMail.IsBodyHtml = True
-                    Dim objSMTP As New SmtpClient(Smtpserver)
-                    ' SmtpClient rejects a port of 0 or less, so a settings file that never gave a
-                    ' port fails here.
-                    objSMTP.Port = Port
-                    objSMTP.Credentials = New System.Net.NetworkCredential(Smtpusername, Smtppassword)
-                    ' SSL is switched on only for port 587. Any other port sends without it.
-                    If Port = 587 Then
-                        objSMTP.EnableSsl = True
-                    End If
-                    objSMTP.Send(objNewMail)
+                    Using objSMTP As New SmtpClient(Smtpserver)
+                        ' SmtpClient rejects a port of 0 or less, so a settings file that never gave
+                        ' a port fails here.
+                        objSMTP.Port = Port
+                        objSMTP.Credentials = New System.Net.NetworkCredential(Smtpusername, Smtppassword)
+                        ' SSL is switched on only for port 587. Any other port sends without it.
+                        If Port = 587 Then
+                            objSMTP.EnableSsl = True
+                        End If
+                        objSMTP.Send(objNewMail)
+                    End Using
                 End If
                 ' Cleared so that a later call whose settings file has no row sends nothing rather
                 ' than reusing this address.
@@ -224,6 +225,7 @@ Public Class SendEMail
             Error_Handler_File("email Class", ex.StackTrace, ex.Message, Err.Number.ToString)
             Return False
         Finally
+            objNewMail.Dispose()
             objNewMail = Nothing
         End Try
     End Function

@@ -240,6 +240,13 @@ Public Class Service1
                         created_within = dv(0).Item("Value").ToString
                         dv.RowFilter = ("Key='TempPath'")
                         TempFolder = dv(0).Item("Value").ToString
+                        ' The zips lie in the TempZip subfolder, as makezipfile makes it, so the
+                        ' upload, the cleanup and the retry of every tick look there.
+                        If TempFolder = String.Empty Then
+                            TempFolder = My.Application.Info.DirectoryPath() & "\TempZip"
+                        ElseIf Not TempFolder.Contains("\TempZip") Then
+                            TempFolder = TempFolder & "\TempZip"
+                        End If
                     End If
                 End If
             End If
@@ -381,8 +388,7 @@ Public Class Service1
                     updateLogDS.WriteXml(lstSettingFiles & "\updatelog.xml")
                 Next
                 ApplicationFlow("Deleting older uploaded files from FTP")
-                ' delete_uploaded_file rereads updatelog.xml and replaces updateLogDS and
-                ' updateLogTable with the loaded copies.
+                ' delete_uploaded_file reloads updateLogDS and updateLogTable from updatelog.xml.
                 delete_uploaded_file()
                 ' A report is sent only if at least one file was found in the temp folder.
                 If flag Then
@@ -465,8 +471,8 @@ Public Class Service1
         Dim strmakezip As String = ""
         ApplicationFlow(TempFolder.ToString() & " " & filename)
         ' This rewrites the TempFolder property itself, so the upload and cleanup steps that
-        ' follow in this pass scan the TempZip subfolder. GetFTPData resets it to the configured
-        ' path on every tick.
+        ' follow in this pass scan the TempZip subfolder. GetFTPData sets it the same way on
+        ' every tick.
         If TempFolder = String.Empty Then
             TempFolder = My.Application.Info.DirectoryPath() & "\TempZip"
 
@@ -480,9 +486,8 @@ Public Class Service1
         ' Only the second dot-separated part is checked. a.zip is copied as it is, while a.b.zip
         ' is zipped again.
         If filename.Split(".").Length > 1 AndAlso filename.Split(".")(1) = "zip" Then
-            ' File.Copy without overwrite throws if the name already exists in the temp folder.
-            ' This is outside the Try, so the exception reaches getfiles and ends its loop.
-            File.Copy(filepath, TempFolder & "\" & filename)
+            ' A copy left in the temp folder by a failed upload is overwritten.
+            File.Copy(filepath, TempFolder & "\" & filename, True)
             Return True
 
         Else
@@ -553,9 +558,9 @@ Public Class Service1
         Dim flag As Boolean = False
         Try
             If File.Exists(lstSettingFiles & "\updatelog.xml") Then
-                updateLogDS = New DataSet("Files")
-                updateLogTable = New DataTable("File")
-
+                ' Read back into the log's own table, so a file that holds no rows leaves its
+                ' columns for the next run.
+                updateLogDS.Clear()
                 updateLogDS.ReadXml(lstSettingFiles & "\updatelog.xml")
                 If updateLogDS.Tables.Count > 0 Then
                     updateLogTable = updateLogDS.Tables(0)
@@ -731,6 +736,10 @@ Public Class Service1
 
                     Next
                     dsupdate.WriteXml((lstSettingFiles & "\updatelog.xml"), XmlWriteMode.IgnoreSchema)
+                    ' The run's copy of the log takes these statuses, so the next run does not write
+                    ' the old ones back.
+                    updateLogDS.Clear()
+                    updateLogDS.ReadXml(lstSettingFiles & "\updatelog.xml")
                     Dim email As New SendEMail
                     If ds.Tables(0).Rows.Count > 0 Then
                         email.sendMail(ds.Tables(0))
@@ -740,7 +749,7 @@ Public Class Service1
 
             End If
         Catch ex As Exception
-
+            Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
         End Try
     End Sub
     Private Sub CreateemailLog()

@@ -83,6 +83,41 @@ Public Class AutoBackupServiceTests
     End Sub
 
     <Fact>
+    Public Sub ATempPathWithoutTempZipIsRetriedFromTempZip()
+        SetKeys(SettingsFile, "TempPath", SettingFiles)
+        WriteFile(LocalPath, "gamma.txt", 100)
+        Directory.Delete(Path.Combine(FtpRoot, "backup"))
+        Dim service As Service1 = Started(Of Service1)()
+        Tick(service, NextUploadFile, True)
+        Directory.CreateDirectory(Path.Combine(FtpRoot, "backup"))
+        Tick(service, NextUploadFile, False)
+        Assert.True(OnFtp("gamma.zip"))
+        Assert.False(File.Exists(Path.Combine(TempZip, "gamma.zip")))
+    End Sub
+
+    <Fact>
+    Public Sub ASourceZipLeftInTempZipByAFailedRunIsReplacedAndUploaded()
+        WriteFile(LocalPath, "delta.zip", 100)
+        Directory.Delete(Path.Combine(FtpRoot, "backup"))
+        Dim service As Service1 = Started(Of Service1)()
+        Tick(service, NextUploadFile, True)
+        Assert.True(File.Exists(Path.Combine(TempZip, "delta.zip")))
+        Directory.CreateDirectory(Path.Combine(FtpRoot, "backup"))
+        Tick(service, NextUploadFile, True)
+        Assert.True(OnFtp("delta.zip"))
+    End Sub
+
+    <Fact>
+    Public Sub ARunWithNothingToUploadOnAnEmptyLogLeavesTheLogForTheNextRun()
+        Dim service As Service1 = Started(Of Service1)()
+        EmptyFolder(TempZip)
+        Tick(service, NextUploadFile, True)
+        WriteFile(LocalPath, "epsilon.txt", 100)
+        Tick(service, NextUploadFile, True)
+        Assert.Equal("Uploaded", LogStatus(LogFile)("epsilon.zip"))
+    End Sub
+
+    <Fact>
     Public Sub OldUploadsAreDeletedFromTheServerButNeverWithForever()
         WriteFile(Path.Combine(FtpRoot, "backup"), "old.zip", 10)
         WriteFile(Path.Combine(FtpRoot, "backup"), "new.zip", 10)

@@ -31,12 +31,13 @@ Public Class OnlinebackupTests
     Public Sub DueTickZipsUploadsLogsMailsAndMovesTheUploadTime()
         WriteFile(LocalPath, "alpha.txt", 100)
         WriteFile(LocalPath, "beta.log", 200)
+        WriteFile(LocalPath, "notes", 300)
         Dim mails As Integer = MailCount()
         Dim service As Service1 = Started(Of Service1)()
         Dim dueAt As Date = CDate(Stamp(Now.AddHours(-1)))
         Tick(service, NextUploadFile, True)
 
-        Assert.True(OnFtp("alpha.zip") And OnFtp("beta.zip"))
+        Assert.True(OnFtp("alpha.zip") And OnFtp("beta.zip") And OnFtp("notes.zip"))
         Assert.Equal("Uploaded", LogStatus(LogFile)("alpha.zip"))
         Assert.Equal("Uploaded", LogStatus(LogFile)("beta.zip"))
         Assert.Empty(Directory.GetFiles(TempFolder))
@@ -80,6 +81,16 @@ Public Class OnlinebackupTests
         Assert.False(File.Exists(Path.Combine(TempFolder, "gamma.zip")))
         Assert.Equal(mails + 1, MailCount())
         Assert.Contains("gamma.zip", LastMail())
+    End Sub
+
+    <Fact>
+    Public Sub ARunWithNothingToUploadOnAnEmptyLogLeavesTheLogForTheNextRun()
+        Dim service As Service1 = Started(Of Service1)()
+        EmptyFolder(TempFolder)
+        Tick(service, NextUploadFile, True)
+        WriteFile(LocalPath, "delta.txt", 100)
+        Tick(service, NextUploadFile, True)
+        Assert.Equal("Uploaded", LogStatus(LogFile)("delta.zip"))
     End Sub
 
     <Fact>

@@ -81,6 +81,9 @@ Public Class WindowTests
                  Assert.False(window.dglog.Columns(0).Visible)
                  Assert.Equal("backup@localhost.localdomain", window.txtTo.Text)
                  Assert.Equal("127.0.0.1", window.txtSMTP.Text)
+                 SetKeys(SettingsFile, "Host", "localhost")
+                 window.GetFTPData()
+                 Assert.Equal("localhost", window.StrRemoteHost)
              End Sub)
     End Sub
 
@@ -205,7 +208,16 @@ Public Class WindowTests
 
     <Fact>
     Public Sub EmailUpdateWritesTheSettingsThatTheServiceReads()
+        Dim settingFile As String = Path.Combine(AppDir, "Setting.xml")
         Open(Sub(window)
+                 File.Move(settingFile, settingFile & ".saved")
+                 Directory.CreateDirectory(settingFile)
+                 Try
+                     Assert.Contains("Setting.xml", Click(window.btnEmailUpdate).Single())
+                 Finally
+                     Directory.Delete(settingFile)
+                     File.Move(settingFile & ".saved", settingFile)
+                 End Try
                  window.txtTo.Text = "ops@localhost.localdomain"
                  window.txtCC.Text = "audit@localhost.localdomain"
                  window.txtSMTP.Text = "localhost"
