@@ -134,54 +134,52 @@ Public Class SendEMail
     ''' </summary>
     Function sendMail(ByVal dt As DataTable) As Boolean
         Dim objMM As New MailMessage
-        Dim NewJobEntry, checkMailFrom As Integer
+        Dim srNo As Integer
 
-        NewJobEntry = 0
-        checkMailFrom = 1
+        srNo = 1
 
 
         Try
-            Dim isTrue As Boolean = View()
-            If (isTrue) Then
-                Dim neMsg As String = String.Empty
-                neMsg &= "<html><head>"
-                neMsg &= "<title></title>"
-                neMsg &= "</head>"
-                neMsg &= "<body><Font face=""tahoma"" size=""2"">"
-                neMsg &= "<br>"
-                neMsg &= "Server:" & My.Computer.Name
-                neMsg &= "<br><br>"
-                neMsg &= "Online Backup Status:"
-                neMsg &= "<br /><br />"
-                neMsg &= "<Table Border=1 cellspacing=0>"
-                neMsg &= "<tr>"
-                neMsg &= "<td><Font face=""tahoma"" size=""1.5"">Sr No</font></td>"
-                neMsg &= "<td><Font face=""tahoma"" size=""1.5"">File Name</font></td>"
+            If View() Then
+                Dim mailBody As String = String.Empty
+                mailBody &= "<html><head>"
+                mailBody &= "<title></title>"
+                mailBody &= "</head>"
+                mailBody &= "<body><Font face=""tahoma"" size=""2"">"
+                mailBody &= "<br>"
+                mailBody &= "Server:" & My.Computer.Name
+                mailBody &= "<br><br>"
+                mailBody &= "Online Backup Status:"
+                mailBody &= "<br /><br />"
+                mailBody &= "<Table Border=1 cellspacing=0>"
+                mailBody &= "<tr>"
+                mailBody &= "<td><Font face=""tahoma"" size=""1.5"">Sr No</font></td>"
+                mailBody &= "<td><Font face=""tahoma"" size=""1.5"">File Name</font></td>"
 
-                neMsg &= "<td><Font face=""tahoma"" size=""1.5"">Created Date</font></td>"
-                neMsg &= "<td><Font face=""tahoma"" size=""1.5"">Uploaded Date</font></td>"
-                neMsg &= "<td><Font face=""tahoma"" size=""1.5"">Deleted Date</font></td>"
-                neMsg &= "<td><Font face=""tahoma"" size=""1.5"">Status</font></td>"
+                mailBody &= "<td><Font face=""tahoma"" size=""1.5"">Created Date</font></td>"
+                mailBody &= "<td><Font face=""tahoma"" size=""1.5"">Uploaded Date</font></td>"
+                mailBody &= "<td><Font face=""tahoma"" size=""1.5"">Deleted Date</font></td>"
+                mailBody &= "<td><Font face=""tahoma"" size=""1.5"">Status</font></td>"
 
-                neMsg &= "</tr>"
+                mailBody &= "</tr>"
                 ipaddr = System.Net.Dns.GetHostEntry(System.Net.Dns.GetHostName()).AddressList(0).ToString()
-                ' Serial numbers come from checkMailFrom and start at 1. An empty table still
+                ' Serial numbers come from srNo and start at 1. An empty table still
                 ' sends a header-only report.
                 If (dt.Rows.Count > 0) Then
 
                     For Each dr As DataRow In dt.Rows
-                        neMsg &= "<tr>"
+                        mailBody &= "<tr>"
                         ' Empty upload or deletion dates become &nbsp; so the cell still renders
                         ' with its border.
-                        Dim neMsg1 As String = "<td><Font face=""tahoma"" size=""1.5"">" & checkMailFrom.ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("FileName").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Created_Date").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Uploaded_Date").ToString()), "&nbsp;", dr("Uploaded_Date").ToString()) & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Deleted_Date").ToString()), "&nbsp;", dr("Deleted_Date").ToString()) & "</font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Status").ToString() & "</font></td>"
-                        neMsg = neMsg & neMsg1 & "</tr>"
-                        checkMailFrom += 1
+                        Dim rowCells As String = "<td><Font face=""tahoma"" size=""1.5"">" & srNo.ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("FileName").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Created_Date").ToString() & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Uploaded_Date").ToString()), "&nbsp;", dr("Uploaded_Date").ToString()) & "</Font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & IIf(String.IsNullOrEmpty(dr("Deleted_Date").ToString()), "&nbsp;", dr("Deleted_Date").ToString()) & "</font></td>" & "<td><Font face=""tahoma"" size=""1.5"">" & dr("Status").ToString() & "</font></td>"
+                        mailBody = mailBody & rowCells & "</tr>"
+                        srNo += 1
                     Next
                 End If
-                neMsg &= "</Table>"
-                neMsg &= "<br><br><br><br>This alert has been generated by Northwind Automated schedule FTP from Northwind Systems. For more information please visit <a href=""http://www.northwind.example"">www.northwind.example</a>"
-                neMsg &= "</font></body>"
-                neMsg &= "</html>"
+                mailBody &= "</Table>"
+                mailBody &= "<br><br><br><br>This alert has been generated by Northwind Automated schedule FTP from Northwind Systems. For more information please visit <a href=""http://www.northwind.example"">www.northwind.example</a>"
+                mailBody &= "</font></body>"
+                mailBody &= "</html>"
                 ' With no alert address, nothing is sent but the result is still True.
                 If (Len(Alerttoemail) > 0) Then
                     With objMM
@@ -197,7 +195,7 @@ Public Class SendEMail
                             .Bcc.Add(BCC)
                         End If
                         .Subject = My.Computer.Name & " Backup Status at " & System.DateTime.Now.ToString()
-                        .Body = neMsg
+                        .Body = mailBody
                         .IsBodyHtml = True
 
                         Using newClient As New SmtpClient(Smtpserver)

@@ -209,30 +209,29 @@ Public Class Service1
 
     Sub GetFTPData()
         Try
-            Dim dr As DataView
-            Dim settings = "Value"
+            Dim dv As DataView
             ' ReadXml throws if FTPSettings.xml is missing, which leaves every setting unset.
             ' Settings are key/value rows.
             _dsXMLFTP.ReadXml(_XMLFTPPath)
             If _dsXMLFTP IsNot Nothing Then
                 If Not _dsXMLFTP.Tables Is Nothing Then
-                    dr = _dsXMLFTP.Tables(0).DefaultView
+                    dv = _dsXMLFTP.Tables(0).DefaultView
                     If _dsXMLFTP.Tables(0).Rows.Count > 0 Then
 
-                        ' dr(0) throws when a key is absent, and the Catch then skips every key
+                        ' dv(0) throws when a key is absent, and the Catch then skips every key
                         ' read after it, in this order.
-                        dr.RowFilter = "Key='Host'"
-                        StrRemoteHost = dr(0)("Value").ToString
-                        dr.RowFilter = "Key='UserName'"
-                        StrRemoteUser = dr(0)("Value").ToString
-                        dr.RowFilter = "Key='Password'"
-                        StrRemotePassword = dr(0)("Value").ToString
-                        dr.RowFilter = "Key='RemotePath'"
-                        StrRemotePath = dr(0)("Value").ToString
-                        dr.RowFilter = "Key='LocalPath'"
-                        StrLocalPath = dr(0)("Value").ToString
-                        dr.RowFilter = "Key='Created_Within'"
-                        created_within = dr(0)("Value").ToString
+                        dv.RowFilter = "Key='Host'"
+                        StrRemoteHost = dv(0)("Value").ToString
+                        dv.RowFilter = "Key='UserName'"
+                        StrRemoteUser = dv(0)("Value").ToString
+                        dv.RowFilter = "Key='Password'"
+                        StrRemotePassword = dv(0)("Value").ToString
+                        dv.RowFilter = "Key='RemotePath'"
+                        StrRemotePath = dv(0)("Value").ToString
+                        dv.RowFilter = "Key='LocalPath'"
+                        StrLocalPath = dv(0)("Value").ToString
+                        dv.RowFilter = "Key='Created_Within'"
+                        created_within = dv(0)("Value").ToString
                     End If
                 End If
             End If
@@ -428,8 +427,6 @@ Public Class Service1
     ' TO Delete The files in Templocation
 
     Sub deletelocal_zip()
-        Dim rowDeleted As Boolean = False
-
         Try
             If Directory.Exists(My.Application.Info.DirectoryPath + "\Temp") Then
                 Dim dirInfo As New DirectoryInfo(My.Application.Info.DirectoryPath + "\Temp")
