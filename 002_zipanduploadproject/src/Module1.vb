@@ -6,10 +6,10 @@ Module Module1
     Public sAppName As String = "Fabrikam Automated schedule FTP"
 
     ''' <summary>
-    ''' Each call appends one block to Errors.txt in the application folder; Line_Number is free
-    ''' text written as Error Information.
+    ''' Each call appends one block to Errors.txt in the application folder. Error_Information is
+    ''' free text, such as a stack trace.
     ''' </summary>
-    Public Sub Error_Handler_File(ByVal Form_Name As String, ByVal Line_Number As String, ByVal Error_Message As String, ByVal Error_Number As String)
+    Public Sub Error_Handler_File(ByVal Form_Name As String, ByVal Error_Information As String, ByVal Error_Message As String, ByVal Error_Number As String)
 
         Dim sw As New StreamWriter(My.Application.Info.DirectoryPath & "\Errors.txt", True)
         sw.WriteLine("Exception List For Online Backup")
@@ -17,7 +17,7 @@ Module Module1
         sw.WriteLine("----------------------------------")
         sw.WriteLine(DateTime.Now)
         sw.WriteLine("Form Name : " & Form_Name)
-        sw.WriteLine("Error Information : " & Line_Number)
+        sw.WriteLine("Error Information : " & Error_Information)
         sw.WriteLine("Error Number : " & Error_Number)
         sw.WriteLine("Error Message : " & Error_Message)
         sw.WriteLine("----------------------------------")
@@ -29,16 +29,16 @@ Module Module1
     ''' The four arguments fill the Parent Function, Child function, Returns and comments lines, in
     ''' that order.
     ''' </summary>
-    Public Sub Flow_track(ByVal parameter1 As String, ByVal parameter2 As String, ByVal parameter3 As String, ByVal parameter4 As String)
+    Public Sub Flow_track(ByVal Parent_Function As String, ByVal Child_Function As String, ByVal Returns As String, ByVal Comments As String)
         Dim sw As New StreamWriter(My.Application.Info.DirectoryPath & "\flow.txt", True)
         sw.WriteLine("Online BackUp Flow")
         sw.WriteLine("")
         sw.WriteLine("----------------------------------")
         sw.WriteLine(DateTime.Now)
-        sw.WriteLine("Parent Function : " & parameter1)
-        sw.WriteLine("Child function: " & parameter2)
-        sw.WriteLine("Returns : " & parameter3)
-        sw.WriteLine("comments : " & parameter4)
+        sw.WriteLine("Parent Function : " & Parent_Function)
+        sw.WriteLine("Child function: " & Child_Function)
+        sw.WriteLine("Returns : " & Returns)
+        sw.WriteLine("comments : " & Comments)
         sw.WriteLine("----------------------------------")
         sw.WriteLine("")
         sw.Close()

@@ -5,7 +5,7 @@ Module Module1
 
     Private lstProgramData As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
     Public lstSettingFiles As String = lstProgramData + "\" + lstDirectoryName
-    Sub Error_Handler_File(ByVal Form_Name As String, ByVal Line_Number As String, ByVal Error_Message As String, ByVal Error_Number As String)
+    Sub Error_Handler_File(ByVal Form_Name As String, ByVal Error_Information As String, ByVal Error_Message As String, ByVal Error_Number As String)
         Try
             ' If the folder is missing, nothing is logged and the folder is not created.
             If Directory.Exists(lstSettingFiles) Then
@@ -23,7 +23,7 @@ Module Module1
                 srWrite.WriteLine("----------------------------------")
                 srWrite.WriteLine(Date.Now())
                 srWrite.WriteLine("Form Name : " & Form_Name)
-                srWrite.WriteLine("Error Information : " & Line_Number)
+                srWrite.WriteLine("Error Information : " & Error_Information)
                 srWrite.WriteLine("Error Number : " & Error_Number)
                 srWrite.WriteLine("Error Message : " & Error_Message)
                 srWrite.WriteLine("----------------------------------")
