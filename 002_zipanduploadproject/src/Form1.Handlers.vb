@@ -138,7 +138,6 @@ Partial Public Class Form1
 
     Public Sub update_ftpsettings(ByVal key1 As String, ByVal val1 As String)
         Try
-            Dim XMLColumnName As String = "Value"
             Dim dvFTP As DataView
             If Not _dsXMLFTP Is Nothing Then
                 If Not _dsXMLFTP.Tables Is Nothing Then
@@ -211,20 +210,20 @@ Partial Public Class Form1
     End Sub
     Private Sub UpdNextUpload()
         Try
-            Dim Dt As String
-            Dt = CType(Now.Date, String)
+            Dim uploadTimeToday As String
+            uploadTimeToday = CType(Now.Date, String)
 
             Dim ds As DataSet
             ds = New DataSet
-            Dt = Dt + " " + UploadTime + ":00:00"
+            uploadTimeToday = uploadTimeToday + " " + UploadTime + ":00:00"
             Dim nextupload As DateTime
             ' The date is turned into text and back in the current culture, so both conversions
             ' use the same format. For example, with UploadTime "14" and a current time of 15:10,
             ' today at 14:00:00 has passed and the next upload is tomorrow at 14:00:00.
-            If CType(Dt, DateTime) > Now Then
-                nextupload = CType(Dt, DateTime)
+            If CType(uploadTimeToday, DateTime) > Now Then
+                nextupload = CType(uploadTimeToday, DateTime)
             Else
-                nextupload = CType(Dt, DateTime).AddDays(1)
+                nextupload = CType(uploadTimeToday, DateTime).AddDays(1)
             End If
             ' The file must already hold a table with at least one row. Otherwise Rows(0) throws
             ' and the error is logged.
@@ -251,8 +250,7 @@ Partial Public Class Form1
                     ' Only Running and Stopped are handled. A service in any pending or paused
                     ' state is left as it is.
                     If oServicesController.Status = ServiceControllerStatus.Running Then
-                        Dim restartConfirmed As Boolean = MessageBox.Show("Settings Updated.Click Yes to Restart Service", sAppName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes
-                        If restartConfirmed = True Then
+                        If MessageBox.Show("Settings Updated.Click Yes to Restart Service", sAppName, MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
                             ' Shell returns at once because Wait is False. The pause gives the
                             ' stop script time to finish before the start script runs.
                             Shell(My.Application.Info.DirectoryPath & "\" & "Stop Service.bat", AppWinStyle.Hide, False)
@@ -416,14 +414,14 @@ Partial Public Class Form1
     Private Sub btnClearLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearLog.Click
         Try
             Dim file_path As String = Application.StartupPath & "\updatelog.xml"
-            Dim tableCount As Integer
+            Dim rowIndex As Integer
             Dim updds As DataSet
             Dim done As Boolean
             If File.Exists(file_path) Then
                 ' The timer is off while the file is rewritten, so Timer1_Elapsed does not reload
                 ' it halfway through.
                 Timer1.Enabled = False
-                tableCount = 0
+                rowIndex = 0
                 updds = New DataSet
                 updds.ReadXml(file_path)
                 ' The table needs at least one row. On an empty table Rows(0) throws, and the
@@ -432,12 +430,12 @@ Partial Public Class Form1
                     ' The index advances only when a row is kept, because RemoveAt shifts the
                     ' following rows down one place. With rows [Deleted, Ok, Deleted], the index
                     ' goes 0, 0, 1 and the loop ends with one row left.
-                    If updds.Tables(0).Rows(tableCount)("Status") = "Deleted" Then
-                        updds.Tables(0).Rows.RemoveAt(tableCount)
+                    If updds.Tables(0).Rows(rowIndex)("Status") = "Deleted" Then
+                        updds.Tables(0).Rows.RemoveAt(rowIndex)
                     Else
-                        tableCount = tableCount + 1
+                        rowIndex = rowIndex + 1
                     End If
-                    If tableCount = updds.Tables(0).Rows.Count Then
+                    If rowIndex = updds.Tables(0).Rows.Count Then
                         done = True
                     End If
                 End While
@@ -501,7 +499,6 @@ Partial Public Class Form1
             StrRemotePassword = txtpwd.Text
 
             StrRemotePath = txtremotefolder.Text
-            Dim XMLColumnName As String = "Value"
             Dim dvXML As DataView
             If Not _dsXMLFTP Is Nothing Then
                 If Not _dsXMLFTP.Tables Is Nothing Then

@@ -114,7 +114,6 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub GetFTPData()
         Try
-            Dim NODESTR As String = "Value"
             Dim dv As System.Data.DataView
             ' Emptied first: ReadXml adds the file's rows after those of the last read, and the
             ' lookups below take the first match, so a reread would keep the old values.
@@ -185,7 +184,7 @@ Partial Public Class Form1
                 End If
             Else
                 MessageBox.Show("FTP Login failed for the user", sAppName, MessageBoxButtons.OK)
-                Module1.Error_Handler_File("TestFTP", CStr(0), "FTP Login failed for the user", CStr(0))
+                Module1.Error_Handler_File("TestFTP", "0", "FTP Login failed for the user", "0")
             End If
         Catch ex As Exception
             MessageBox.Show("Message from FTP Server was: " & ex.Message.ToString)
@@ -211,7 +210,7 @@ Partial Public Class Form1
                 MessageBox.Show("Login successful", sAppName, MessageBoxButtons.OK)
             Else
                 MessageBox.Show("FTP Login failed for the user", sAppName, MessageBoxButtons.OK)
-                Module1.Error_Handler_File("TestFTP", CStr(0), "FTP Login failed for the user", CStr(0))
+                Module1.Error_Handler_File("TestFTP", "0", "FTP Login failed for the user", "0")
             End If
         Catch ex As Exception
             MessageBox.Show("Message from FTP Server was: " & ex.Message.ToString)
