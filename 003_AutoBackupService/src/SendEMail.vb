@@ -142,7 +142,6 @@ Public Class SendEMail
         Dim objNewMail As New MailMessage
         Dim lsEmailString As String
         Dim lsHTMLString As String
-        Dim liSrNo As Integer = 0
         ' Serial numbers in the table start at 1.
         Dim i As Integer = 1
         Try

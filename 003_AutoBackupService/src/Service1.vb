@@ -213,9 +213,7 @@ Public Class Service1
     Public Sub GetFTPData()
 
         Dim dv As DataView
-        Dim myps As String
         Try
-            myps = "Value"
             ' Emptied first: ReadXml adds the file's rows after those of the last read, and the
             ' lookups below take the first match, so a reread would keep the old values.
             _dsXMLFTP.Clear()
@@ -259,7 +257,7 @@ Public Class Service1
     End Sub
 
     Public Function getfiles()
-        Dim flag As Boolean = False
+        Dim anyZipFound As Boolean = False
         Dim objEMAIL As New SendEMail
         Dim Fileuploaded As Boolean = False
         Try
@@ -300,7 +298,7 @@ Public Class Service1
                 Dim finfo As DirectoryInfo = New DirectoryInfo(TempFolder)
                 Dim drs As DataRow()
                 For Each f In finfo.GetFiles
-                    flag = True
+                    anyZipFound = True
                     Fileuploaded = False
                     Fileuploaded = upload_zipped_files(f.FullName, f.Name)
                     If Fileuploaded Then
@@ -315,7 +313,7 @@ Public Class Service1
                     ' Single quotes are doubled for the DataTable.Select syntax. For example,
                     ' O'Brien.zip becomes FileName='O''Brien.zip'.
                     Dim expr As String = "FileName='" + f.Name.ToString.Replace("'", "''") + "'"
-                    drs = updateLogTable.[Select](expr)
+                    drs = updateLogTable.Select(expr)
                     If drs.Length > 0 Then
                         ' Created_Date is reset on every re-upload, so delete_uploaded_file counts
                         ' a file's age from its latest upload, not its first.
@@ -391,7 +389,7 @@ Public Class Service1
                 ' delete_uploaded_file reloads updateLogDS and updateLogTable from updatelog.xml.
                 delete_uploaded_file()
                 ' A report is sent only if at least one file was found in the temp folder.
-                If flag Then
+                If anyZipFound Then
                     ApplicationFlow("Sending mail")
                     objEMAIL.sendMail(emaillog.Tables(0))
                     ApplicationFlow("Mail Sent")
@@ -406,7 +404,7 @@ Public Class Service1
             ' Cleared here so each report only lists rows added during this run, whether the run
             ' finished or threw.
             emaillodtable.Rows.Clear()
-            flag = False
+            anyZipFound = False
             Timer1.Enabled = True
             ApplicationFlow("Timer Enabled")
         End Try
@@ -415,7 +413,6 @@ Public Class Service1
     ''' Empties the whole temp folder. The overload below removes a single file.
     ''' </summary>
     Public Sub deletelocal_zip()
-        Dim flag As Boolean = False
         Try
 
 
@@ -434,7 +431,7 @@ Public Class Service1
         End Try
     End Sub
     Public Function check_file_exits(filename As String) As Boolean
-        Dim flag As Boolean = False
+        Dim fileExists As Boolean = False
         Dim dsLog As New DataSet
         Dim dtLog As New DataTable
         Try
@@ -447,7 +444,7 @@ Public Class Service1
                     ' The first matching row decides: Uploaded gives True and Retry gives False.
                     If filename.Split(".")(0) = dr("FileName").ToString.Split(".")(0) Then
                         If dr("Status") = "Uploaded" Then
-                            flag = True
+                            fileExists = True
                             Exit For
 
                         ElseIf dr("Status") = "Retry" Then
@@ -455,7 +452,7 @@ Public Class Service1
                         End If
 
                     Else
-                        flag = False
+                        fileExists = False
                     End If
                 Next
             End If
@@ -465,7 +462,7 @@ Public Class Service1
             dt.Dispose()
             ds.Dispose()
         End Try
-        Return flag
+        Return fileExists
     End Function
     Public Function makezipfile(filename As String, filepath As String, Optional createdday As String = "") As Boolean
         Dim strmakezip As String = ""
@@ -493,14 +490,13 @@ Public Class Service1
         Else
             Try
 
-                Dim str As String() = filename.Split(".")
+                Dim nameParts As String() = filename.Split(".")
                 ' The zip is named after the text before the first dot. For example,
                 ' report.v2.xlsx becomes report.zip, so two files sharing that prefix map to the
                 ' same zip name.
-                strmakezip = str(0)
+                strmakezip = nameParts(0)
                 Dim zipObj As New ZipHelper
-                Dim res = zipObj.AddFilesToZip(TempFolder & "\" & strmakezip & ".zip", IO.Path.GetDirectoryName(filepath), filename, False, "")
-                If res Then
+                If zipObj.AddFilesToZip(TempFolder & "\" & strmakezip & ".zip", IO.Path.GetDirectoryName(filepath), filename, False, "") Then
                     ApplicationFlow(strmakezip & ".zip Created in Temp")
                     Return True
                 Else
@@ -514,7 +510,7 @@ Public Class Service1
         End If
     End Function
     Public Function upload_zipped_files(fullnamewithpath As String, filename As String) As Boolean
-        Dim flag As Boolean = False
+        Dim uploaded As Boolean = False
         Try
             ' FTP paths need forward slashes. For example, backup\daily becomes backup/daily.
             StrRemotePath = StrRemotePath.ToString.Replace("\", "/")
@@ -522,11 +518,11 @@ Public Class Service1
             StrRemotePath = StrRemotePath.ToString.Replace("\", "/")
             ' A new client is made for each upload using the current settings.
             If fclient.Upload(fullnamewithpath, StrRemotePath & "/" & filename) Then
-                flag = True
+                uploaded = True
             Else
-                flag = False
+                uploaded = False
             End If
-            Return flag
+            Return uploaded
         Catch ex As Exception
             Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
             Return False
@@ -555,7 +551,7 @@ Public Class Service1
         End Try
     End Sub
     Public Function delete_uploaded_file() As Boolean
-        Dim flag As Boolean = False
+        Dim logRead As Boolean = False
         Try
             If File.Exists(lstSettingFiles & "\updatelog.xml") Then
                 ' Read back into the log's own table, so a file that holds no rows leaves its
@@ -619,14 +615,14 @@ Public Class Service1
                     End If
                     ' True only when the log file held a table. Otherwise the function ends
                     ' without a Return and gives False.
-                    flag = True
-                    Return flag
+                    logRead = True
+                    Return logRead
                 End If
 
             End If
         Catch ex As Exception
             Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
-            Return flag
+            Return logRead
         End Try
     End Function
     Private Sub CreateUpdateLog()
@@ -708,7 +704,7 @@ Public Class Service1
                     Dim drs As DataRow() = dsupdate.Tables(0).Select("Status='Retry'")
                     For i As Integer = 0 To drs.Length - 1
                         filepath = folderPath & "\" & drs(i)("FileName")
-                        If Io.File.Exists(filepath) Then
+                        If File.Exists(filepath) Then
                             success = upload_zipped_files(filepath, drs(i)("FileName"))
                             If success Then
                                 Dim newDR As DataRow = ds.Tables(0).NewRow
@@ -779,7 +775,7 @@ Public Class Service1
     ''' remote file both give False. If no local file is found, its size stays 0.
     ''' </summary>
     Private Function checkuploadedfilesize(remotefile As String, filename As String) As Boolean
-        Dim flag As Boolean = False
+        Dim isUploaded As Boolean = False
         Dim localfilesize As Long
         Dim remotefilesize As Long
         Try
@@ -794,11 +790,11 @@ Public Class Service1
             fclient = New FTPclient(StrRemoteHost, StrRemoteUser, StrRemotePassword)
             remotefilesize = fclient.GetFileSize(remotefile)
             If localfilesize > remotefilesize Then
-                flag = False
+                isUploaded = False
             ElseIf localfilesize = remotefilesize Then
-                flag = True
+                isUploaded = True
             End If
-            Return flag
+            Return isUploaded
         Catch ex As Exception
             Error_Handler_File(ex.Source, ex.StackTrace, ex.Message, Err.Number.ToString)
             Return False
